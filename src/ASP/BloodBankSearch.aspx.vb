@@ -12,6 +12,7 @@ Namespace ASP
     ''' </summary>
     Public Class bloodbank_bloodbanksearch_aspx
         Inherits Global.BloodBank_BloodBankSearch
+        Implements System.Web.SessionState.IRequiresSessionState
 
         Private Shared __initialized As Boolean
         Private Shared __stringResource As Object
@@ -1696,9 +1697,10 @@ Namespace ASP
             Me.UpdatePanel2 = ctrl
             ctrl.ContentTemplate = New CompiledTemplateBuilder(New BuildTemplateMethod(AddressOf __BuildControl__control15))
             ctrl.ID = "UpdatePanel2"
-            Dim attrs As IAttributeAccessor = ctrl
+            ' Mono's UpdatePanel does not implement IAttributeAccessor; the style is set where it does.
+            Dim attrs As IAttributeAccessor = TryCast(CObj(ctrl), IAttributeAccessor)
             ' Fills 81% of the form's height, below the search blocks.
-            attrs.SetAttribute("style", "width: 100%; box-sizing: border-box; height: 81%;")
+            If attrs IsNot Nothing Then attrs.SetAttribute("style", "width: 100%; box-sizing: border-box; height: 81%;")
             __BuildControl__control111(ctrl.Triggers)
             Return ctrl
         End Function
