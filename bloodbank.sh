@@ -15,7 +15,7 @@ WWW=$ROOT/out/www
 export MONO_IOMAP=all
 
 install_packages() {
-  local wanted="mono-runtime libmono-system-web4.0-cil libmono-system-web-extensions4.0-cil mono-fastcgi-server4 nginx-light postgresql" missing=""
+  local wanted="mono-devel libmono-system-web4.0-cil libmono-system-web-extensions4.0-cil mono-fastcgi-server4 nginx-light postgresql" missing=""
   for p in $wanted; do dpkg -s "$p" >/dev/null 2>&1 || missing="$missing $p"; done
   if [ -n "$missing" ]; then
     apt-get update -qq
@@ -90,7 +90,7 @@ case "${1:-start}" in
   test)
     install_packages; start_database; build_site; start_site
     dotnet build tests/Tests.vbproj -c Release -nologo -v q
-    BLOODBANK_URL="http://127.0.0.1:$PORT" mono "$(ls -d ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48)/xunit.console.exe" \
+    BLOODBANK_URL="http://127.0.0.1:$PORT" mono "${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
       tests/bin/Release/net48/Tests.dll -noshadow -parallel none
     ;;
   stop) stop_site ;;
