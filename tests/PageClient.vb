@@ -45,8 +45,8 @@ Public Class PageClient
     Public Sub Check(ByVal id As String, Optional ByVal grid As String = Nothing, Optional ByVal cellText As String = Nothing)
         Dim root As HtmlNode = Document.DocumentNode
         If grid IsNot Nothing Then root = root.SelectNodes("//table[@id='" & grid & "']//tr").First(Function(tr) tr.SelectNodes("td") IsNot Nothing AndAlso tr.SelectNodes("td").Any(Function(td) td.InnerText.Trim() = cellText))
-        Dim box As HtmlNode = root.SelectNodes(".//input[@type='checkbox']").First(Function(b) b.Id = id OrElse b.GetAttributeValue("name", "").EndsWith("$" & id))
-        Fields(box.GetAttributeValue("name", "")) = "on"
+        Dim box As HtmlNode = root.SelectNodes(".//input[@type='checkbox']").First(Function(b) b.Id = id OrElse FieldName(b).EndsWith("$" & id))
+        Fields(FieldName(box)) = "on"
     End Sub
 
     ''' <summary>The texts of the cells of the grid's data rows.</summary>
@@ -99,7 +99,7 @@ Public Class PageClient
     ''' <summary>What a browser posts: text, hidden and ticked boxes, each select's chosen option, text areas.</summary>
     Private Sub ReadFields(ByVal root As HtmlNode)
         For Each input As HtmlNode In If(root.SelectNodes("//input[@name]"), Enumerable.Empty(Of HtmlNode)())
-            Dim name As String = input.GetAttributeValue("name", "")
+            Dim name As String = FieldName(input)
             Select Case input.GetAttributeValue("type", "text")
                 Case "text", "hidden" : Fields(name) = HtmlEntity.DeEntitize(input.GetAttributeValue("value", ""))
                 Case "checkbox" : If input.Attributes("checked") IsNot Nothing Then Fields(name) = "on" Else Fields.Remove(name)
@@ -107,12 +107,17 @@ Public Class PageClient
         Next
         For Each list As HtmlNode In If(root.SelectNodes("//select[@name]"), Enumerable.Empty(Of HtmlNode)())
             Dim chosen As HtmlNode = If(list.SelectSingleNode("option[@selected]"), list.SelectSingleNode("option"))
-            If chosen IsNot Nothing Then Fields(list.GetAttributeValue("name", "")) = HtmlEntity.DeEntitize(chosen.GetAttributeValue("value", ""))
+            If chosen IsNot Nothing Then Fields(FieldName(list)) = HtmlEntity.DeEntitize(chosen.GetAttributeValue("value", ""))
         Next
         For Each area As HtmlNode In If(root.SelectNodes("//textarea[@name]"), Enumerable.Empty(Of HtmlNode)())
-            Fields(area.GetAttributeValue("name", "")) = HtmlEntity.DeEntitize(area.InnerText).TrimStart(ChrW(13), ChrW(10))
+            Fields(FieldName(area)) = HtmlEntity.DeEntitize(area.InnerText).TrimStart(ChrW(13), ChrW(10))
         Next
     End Sub
+
+    ''' <summary>The name a browser posts the field under: its first name attribute.</summary>
+    Private Shared Function FieldName(ByVal node As HtmlNode) As String
+        Return node.Attributes.AttributesWithName("name").First().Value
+    End Function
 
     ''' <summary>Whether the answer's scripts show (or hide) the element.</summary>
     Public Function Shows(ByVal id As String) As Boolean

@@ -660,10 +660,19 @@ Namespace ASP
         Public Sub __DataBind__control24(sender As Object, e As EventArgs)
             Dim target As DataBoundLiteralControl = CType(sender, DataBoundLiteralControl)
             Dim container As IDataItemContainer = CType(target.BindingContainer, IDataItemContainer)
-            ' DataItemIndex counts across the whole data source, not just the current page. With
-            ' PageSize 10, the first row of page 2 has index 10 and shows 11.
-            target.SetDataBoundString(0, Convert.ToString(container.DataItemIndex + 1, CultureInfo.CurrentCulture))
+            ' The number counts across the whole data source, not just the current page. With
+            ' PageSize 10, the first row of page 2 shows 11.
+            target.SetDataBoundString(0, Convert.ToString(__RowNumber(container), CultureInfo.CurrentCulture))
         End Sub
+
+        ''' <summary>
+        ''' The row's number across the grid's pages. Mono's GridView restarts DataItemIndex on each
+        ''' page (IIS counts it across the data source), so the number comes from the page instead.
+        ''' </summary>
+        Private Shared Function __RowNumber(container As IDataItemContainer) As Integer
+            Dim grid As GridView = CType(CType(container, Control).NamingContainer, GridView)
+            Return grid.PageIndex * grid.PageSize + container.DisplayIndex + 1
+        End Function
 
         Private Sub __BuildControl__control23(container As Control)
             Dim literal As DataBoundLiteralControl = __BuildControl__control24()
@@ -869,7 +878,7 @@ Namespace ASP
             Dim target As DataBoundLiteralControl = CType(sender, DataBoundLiteralControl)
             Dim container As IDataItemContainer = CType(target.BindingContainer, IDataItemContainer)
             ' Same numbering as the patient grid: the index counts across pages, plus one.
-            target.SetDataBoundString(0, Convert.ToString(container.DataItemIndex + 1, CultureInfo.CurrentCulture))
+            target.SetDataBoundString(0, Convert.ToString(__RowNumber(container), CultureInfo.CurrentCulture))
         End Sub
 
         Private Sub __BuildControl__control43(container As Control)
@@ -1274,7 +1283,7 @@ Namespace ASP
             Dim target As DataBoundLiteralControl = CType(sender, DataBoundLiteralControl)
             Dim container As IDataItemContainer = CType(target.BindingContainer, IDataItemContainer)
             ' Same numbering rule as the other two grids.
-            target.SetDataBoundString(0, Convert.ToString(container.DataItemIndex + 1, CultureInfo.CurrentCulture))
+            target.SetDataBoundString(0, Convert.ToString(__RowNumber(container), CultureInfo.CurrentCulture))
         End Sub
 
         Private Sub __BuildControl__control80(container As Control)
