@@ -1,4 +1,3 @@
-Imports System.Configuration
 Imports Cylaza.Mediware.CAS.Domain
 Imports Npgsql
 

@@ -1,8 +1,6 @@
 Imports System.Globalization
 Imports System.IO
-Imports System.Web
 Imports System.Web.Hosting
-Imports System.Web.UI
 
 Namespace Cylaza.Mediware.CAS.Core
     ''' <summary>
