@@ -133,7 +133,7 @@ Partial Class BloodBank_BloodBankSearch
 
         Try
 
-            If txtBloodBag.Value.Trim().Length > 0 Or txtSegNo.Value.Trim.Length > 0 Or cmb_Component.SelectedIndex > 0 Or cmb_issueStatus.SelectedIndex > 0 Or txtFrmExpiry.Value.Trim().Length > 0 Or txtToExpiry.Value.Trim().Length > 0 Then
+            If txtBloodBag.Value.Trim().Length > 0 Or txtSegNo.Value.Trim.Length > 0 Or cmb_Component.SelectedIndex > 0 Or cmb_issueStatus.SelectedIndex > 0 Or cmbrack.SelectedIndex > 0 Or txtFrmExpiry.Value.Trim().Length > 0 Or txtToExpiry.Value.Trim().Length > 0 Then
                 Dim fDate As Date
                 Dim tDate As Date
 
@@ -203,7 +203,7 @@ Partial Class BloodBank_BloodBankSearch
                         usCount = usCount + 1
                     End If
                 Next
-                If usCount <= 0 And Len(Request("SearchValue")) < 0 Then
+                If usCount <= 0 And Len(Request("SearchValue")) <= 0 And _dtSearchInfo.Rows.Count > 0 Then
                     btnRescreening.Visible = False
                     Dim rowGrid2 As GridViewRow
                     For Each rowGrid2 In grdBldBag.Rows

@@ -73,7 +73,7 @@ Public Class BloodBagSearchTests
 
         Assert.Equal({"04"}, BagNumbers(Search("txtBloodBag", Token, "cmb_Component", "CRYO")))
         Assert.Equal({"02"}, BagNumbers(Search("txtBloodBag", Token, "cmb_issueStatus", "Y")))
-        Assert.Equal({"01"}, BagNumbers(Search("txtBloodBag", Token, "cmbrack", Rack)))
+        Assert.Equal({"01"}, BagNumbers(Search("cmbrack", Rack)))
         Assert.Equal({"04", "05"}, BagNumbers(Search("txtBloodBag", Token, "txtFrmExpiry", Day(-10), "txtToExpiry", Day(-1))))
     End Sub
 
