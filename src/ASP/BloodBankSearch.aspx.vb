@@ -1706,7 +1706,8 @@ Namespace ASP
             Me.UpdatePanel2 = ctrl
             ctrl.ContentTemplate = New CompiledTemplateBuilder(New BuildTemplateMethod(AddressOf __BuildControl__control15))
             ctrl.ID = "UpdatePanel2"
-            ' Mono's UpdatePanel does not implement IAttributeAccessor; the style is set where it does.
+            ' Mono's UpdatePanel does not implement IAttributeAccessor, so CObj keeps the check for run time;
+            ' the style is set where it does.
             Dim attrs As IAttributeAccessor = TryCast(CObj(ctrl), IAttributeAccessor)
             ' Fills 81% of the form's height, below the search blocks.
             If attrs IsNot Nothing Then attrs.SetAttribute("style", "width: 100%; box-sizing: border-box; height: 81%;")
